@@ -99,6 +99,17 @@ Public Class Importar_DUI_Service
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Read once per form and reused for every student and subject.
         parcialesxmateria = ConsultaParcialesxMateria_TE()
+        ' Mono gives a control to the thread that creates its handle, and hidden controls have none
+        ' yet: creating them all here makes the worker's InvokeRequired checks send changes to
+        ' this thread.
+        CrearHandles(Me)
+    End Sub
+
+    Private Sub CrearHandles(ByVal control As Control)
+        Dim handle As IntPtr = control.Handle
+        For Each hijo As Control In control.Controls
+            CrearHandles(hijo)
+        Next
     End Sub
 
 #Region "REALIZAR IMPORTACIÓN"
@@ -919,7 +930,7 @@ Public Class Importar_DUI_Service
 
                         'Es duplicada, y, por lo tanto, la eliminamos
                         'eliminamos del RPES
-                        EliminarMateriaKardex(claveUnica, registroKardex, errror)
+                        EliminarMateriaKardex(registroKardex.ClaveUnica, registroKardex, errror)
                         'agregamos el registro a la tabla de eliminados
                         RegistrosEliminados.Add(registroKardex)
                         'eliminamos el registro del DataSet y el DT 
