@@ -39,7 +39,7 @@ Public Class RegistroKardex
     ''' Only the key, subject, cycle and period are set. The other strings stay Nothing and the
     ''' numbers stay 0. The numeric key becomes plain digits, so 123 becomes "123".
     ''' </summary>
-    Public Sub New(ByVal claveUnica As Short, ByVal claveMateria As String, ByVal ciclo As String, ByVal periodo As String)
+    Public Sub New(ByVal claveUnica As Integer, ByVal claveMateria As String, ByVal ciclo As String, ByVal periodo As String)
         _claveUnica = CStr(claveUnica)
         _claveMateria = claveMateria.Trim()
         _ciclo = ciclo.Trim()
