@@ -19,11 +19,16 @@ Module Programa
         Dim pruebaDUI As Boolean = args.Length > 4 AndAlso CBool(args(4))
 
         Application.EnableVisualStyles()
+        Dim ventana As Form
         If args.Length > 0 AndAlso args(0) = "grupos" Then
-            Application.Run(New FImportar_Grupos_DUI(conexion, usuario, entidad))
+            ventana = New FImportar_Grupos_DUI(conexion, usuario, entidad)
         Else
-            Application.Run(New FSeleccionaIndividual_Todos(conexion, usuario, entidad, pruebaDUI))
+            ventana = New FSeleccionaIndividual_Todos(conexion, usuario, entidad, pruebaDUI)
         End If
+        ' The import's Salir calls Application.ExitThread inside its modal window; under Mono that
+        ' disposes the windows but leaves this loop running, so the program ends with its window.
+        AddHandler ventana.Disposed, Sub() Environment.Exit(0)
+        Application.Run(ventana)
     End Sub
 
 End Module
