@@ -1,0 +1,50 @@
+''' <summary>
+''' The selection window: the terms and careers it lists, and what Continuar refuses.
+''' </summary>
+Public Class SeleccionTests
+
+    <Fact>
+    Public Sub Lista_periodos_y_carreras_y_rechaza_cada_seleccion_incompleta()
+        Bd.Limpiar()
+        Bd.Ejecutar("INSERT INTO Carreras (clave_carrera, Nombrecarrera, grado) VALUES (@p0, @p1, 'L'), (@p2, @p3, 'L')",
+                    "ING", "Ingeniería", "MED", "Medicina")
+        Bd.Ejecutar("INSERT INTO Alumnos (clave_unica, nombre, apellido_paterno, apellido_materno) VALUES (@p0, 'Ana', 'Ruiz', 'Paz')", 123456)
+
+        Using p As New Pantalla(Function() New FSeleccionaIndividual_Todos(Bd.Conexion, "prueba", "1", False))
+            Dim f As FSeleccionaIndividual_Todos = CType(p.Ventana, FSeleccionaIndividual_Todos)
+
+            p.Hacer(Sub() f.rb_individual.Checked = True)
+            p.Pulsar(f.b_continuar)
+            p.EsperarMensajes(2)
+            Assert.Equal({"Es necesario escribir la clave única", "Clave única no válida..."}, p.Mensajes)
+            For Each clave As String In {"12a", "999"}
+                p.Hacer(Sub() f.tbClaveUnica.Text = clave)
+                p.Pulsar(f.b_continuar)
+                p.EsperarMensajes(p.Mensajes.Count + 1)
+                Assert.Equal("Clave única no válida...", p.Mensajes.Last())
+            Next
+
+            ' Newest first: the current term, then the summer, the previous term and the winter.
+            Dim hoy As Date = Date.Today
+            Dim inicio As Integer = If(hoy.Month >= 8, hoy.Year, hoy.Year - 1)
+            Dim esperados() As String = If(hoy.Month >= 8 OrElse hoy.Month = 1,
+                {$"{inicio}-{inicio + 1}  S1", $"{inicio - 1}-{inicio}  VE", $"{inicio - 1}-{inicio}  S2", $"{inicio - 1}-{inicio}  IV"},
+                {$"{inicio}-{inicio + 1}  S2", $"{inicio}-{inicio + 1}  IV", $"{inicio}-{inicio + 1}  S1", $"{inicio - 1}-{inicio}  VE"})
+            p.Hacer(Sub() f.rb_XSemestre.Checked = True)
+            Assert.Equal(esperados, p.Leer(Function() f.cbOpciones.Items.Cast(Of String)().ToArray()))
+            p.Pulsar(f.b_continuar)
+            p.EsperarMensajes(p.Mensajes.Count + 1)
+            Assert.Equal("Es necesario seleccionar un ciclo escolar", p.Mensajes.Last())
+
+            p.Hacer(Sub() f.rb_XCarrera.Checked = True)
+            Assert.Equal({"MED - Medicina", "ING - Ingeniería"}, p.Leer(Function() f.cbOpciones.Items.Cast(Of String)().ToArray()))
+            p.Pulsar(f.b_continuar)
+            p.EsperarMensajes(p.Mensajes.Count + 1)
+            Assert.Equal("Es necesario seleccionar una carrera", p.Mensajes.Last())
+
+            p.Pulsar(f.b_cancelar)
+            p.EsperarDesecho(f)
+        End Using
+    End Sub
+
+End Class
