@@ -28,12 +28,11 @@ Public Class GruposTests
         Return New Pantalla(Function() New FImportar_Grupos_DUI(Bd.Conexion, "prueba", "1"))
     End Function
 
-    ''' <summary>Presses Iniciar and waits until the run ends, Iniciar being enabled again.</summary>
+    ''' <summary>Presses Iniciar and waits until the run has ended.</summary>
     Private Shared Function Iniciar(ByVal p As Pantalla) As FImportar_Grupos_DUI
         Dim f As FImportar_Grupos_DUI = CType(p.Ventana, FImportar_Grupos_DUI)
-        p.Pulsar(f.b_iniciar_proceso)
-        p.Esperar(Function() p.Mensajes.Count > 0 OrElse Not f.b_iniciar_proceso.Enabled)
-        p.Esperar(Function() f.b_iniciar_proceso.Enabled)
+        Assert.True(p.Pulsar(f.b_iniciar_proceso).Wait(TimeSpan.FromSeconds(120)), "The run did not end.")
+        Assert.True(p.Leer(Function() f.b_iniciar_proceso.Enabled))
         Return f
     End Function
 
@@ -108,17 +107,21 @@ Public Class GruposTests
             Iniciar(p)
             Assert.Equal({"NO Seleccionó el Archivo, es necesario que lo Seleccione"}, p.Mensajes)
 
-            ' Cancelar, clicked while the import runs: here, as its question is up.
+            ' Cancelar, clicked as soon as it shows while the import runs.
             p.Mensajes.Clear()
             p.Archivo = Dbf.Grupos("grupos", ("01", "24-25", "S1", "A1", "07:0009:00", 5001, "1234"))
-            p.Respuesta = Function(texto)
-                              If texto.StartsWith("A continuación") Then
-                                  f.BeginInvoke(New Action(Sub() f.b_cancelar.PerformClick()))
-                              End If
-                              Return DialogResult.Yes
-                          End Function
+            p.Hacer(Sub()
+                        Dim persona As New Timer With {.Interval = 1}
+                        AddHandler persona.Tick, Sub()
+                                                     If f.b_cancelar.Visible AndAlso f.b_cancelar.CanSelect Then
+                                                         persona.Stop()
+                                                         f.b_cancelar.PerformClick()
+                                                     End If
+                                                 End Sub
+                        persona.Start()
+                    End Sub)
             Iniciar(p)
-            Assert.Equal("¿Está seguro que desea CANCELAR el proceso?", p.Mensajes(1))
+            Assert.Equal({"¿Está seguro que desea CANCELAR el proceso?"}, p.Mensajes)
         End Using
         Assert.Equal(antes, Horario("2024-2025", "S1"))
     End Sub

@@ -31,7 +31,8 @@ Public Class KardexTests
             Dim importacion As Importar_DUI_Service = Escenario.Importar(p, Sub(f) PorAlumno(f, "123456"))
             Assert.Equal({"123456 5004 Eliminado...", "123456 5001 Se actualizó...", "123456 5002 Se actualizó...", "123456 5003 Se actualizó..."},
                          Escenario.Bitacora(p, importacion))
-            Assert.Equal({"3", "3", "3"}, p.Leer(Function() {importacion.lab_vand.Text, importacion.lab_sond.Text, importacion.lab_actualizadosd.Text}))
+            Assert.Equal({"  Alumno: Ana Ruiz Paz", "3", "3", "3"},
+                         p.Leer(Function() {importacion.lab_titulo.Text, importacion.lab_vand.Text, importacion.lab_sond.Text, importacion.lab_actualizadosd.Text}))
             Salir(p, importacion)
         End Using
         Assert.Equal({"5001 2024-2025 S1 8 A 1 2010 1234", "5002 2024-2025 S1 9 A 1 2010 1234", "5003 2024-2025 S2 5 R 1 2010 1234",

@@ -70,10 +70,18 @@ Friend Class Pantalla
         Return CType(_enlace.Invoke(lectura), T)
     End Function
 
-    ''' <summary>Clicks a button without waiting, since a click may open a modal window.</summary>
-    Public Sub Pulsar(ByVal boton As Button)
-        _enlace.BeginInvoke(New Action(Sub() boton.PerformClick()))
-    End Sub
+    ''' <summary>
+    ''' Clicks a button without waiting, since a click may open a modal window; what it returns is
+    ''' set once the click's handler has returned.
+    ''' </summary>
+    Public Function Pulsar(ByVal boton As Button) As ManualResetEventSlim
+        Dim terminado As New ManualResetEventSlim(False)
+        _enlace.BeginInvoke(New Action(Sub()
+                                           boton.PerformClick()
+                                           terminado.Set()
+                                       End Sub))
+        Return terminado
+    End Function
 
     ''' <summary>The open window of a type, once it is there.</summary>
     Public Function Esperar(Of T As Form)() As T
@@ -154,7 +162,10 @@ Friend Class Pantalla
         For Each campo As FieldInfo In Ventana.GetType().GetFields(CAMPOS).Where(Function(f) GetType(FileDialog).IsAssignableFrom(f.FieldType))
             Dim dialogo As FileDialog = CType(campo.GetValue(Ventana), FileDialog)
             Dim forma As Form = CType(GetType(CommonDialog).GetField("form", CAMPOS).GetValue(dialogo), Form)
-            If forma IsNot Nothing AndAlso forma.Visible AndAlso _atendidas.Add(forma) Then
+            If forma Is Nothing OrElse Not forma.Visible Then
+                ' The same dialog is shown again on the next run.
+                _atendidas.Remove(forma)
+            ElseIf _atendidas.Add(forma) Then
                 Dim nombre As ComboBox = CType(GetType(FileDialog).GetField("fileNameComboBox", CAMPOS).GetValue(dialogo), ComboBox)
                 Dim abrir As Button = CType(GetType(FileDialog).GetField("openSaveButton", CAMPOS).GetValue(dialogo), Button)
                 Dim cancelar As Button = CType(GetType(FileDialog).GetField("cancelButton", CAMPOS).GetValue(dialogo), Button)
