@@ -1,6 +1,7 @@
 #!/usr/bin/env bash
 # Starts the example: the administration program's part, opening the selection window of the
-# kardex import, or the English groups import with "grupos", on the SQL Server stand-in.
+# kardex import, or the English groups import with "grupos", on the SQL Server stand-in with the
+# sample rows of example/datos.sql.
 # Without a display it runs under Xvfb.
 set -euo pipefail
 REPO="$(cd "$(dirname "${BASH_SOURCE[0]}")/.." && pwd)"
@@ -9,6 +10,7 @@ bash scripts/install.sh
 dotnet build ImportacionDUI.sln -c Release -nologo -v q
 bash scripts/sqlserver.sh start
 trap 'bash scripts/sqlserver.sh stop' EXIT
+mariadb --no-defaults --socket="$REPO/.run/mariadb.sock" -u root rpes < example/datos.sql
 if [ -n "${DISPLAY:-}" ]; then
     mono example/bin/Release/net48/Example.exe "$@"
 else
