@@ -2,9 +2,9 @@ Imports System.Reflection
 Imports System.Threading
 
 ''' <summary>
-''' Runs a window on a thread of its own, as the administration program does, and lets a test work
-''' it from outside as a person would: clicking, waiting for what it shows, and answering its
-''' message boxes and its file dialog.
+''' Opens a window on the tests' window thread, as the administration program does, and lets a
+''' test work it from outside as a person would: clicking, waiting for what it shows, and
+''' answering its message boxes and its file dialog.
 ''' </summary>
 Friend Class Pantalla
     Implements IDisposable
@@ -95,32 +95,24 @@ Friend Class Pantalla
 
     ''' <summary>Waits until a condition, checked on the windows' thread, holds.</summary>
     Public Sub Esperar(ByVal condicion As Func(Of Boolean), Optional ByVal segundos As Integer = 120)
-        Dim limite As Date = Date.Now.AddSeconds(segundos)
-        While Not Leer(condicion)
-            If Date.Now > limite Then
-                Throw New TimeoutException("Still waiting. Messages: " & String.Join(" | ", Mensajes))
-            End If
-            Thread.Sleep(100)
-        End While
+        Sondear(Function() Leer(condicion), segundos)
     End Sub
 
     ''' <summary>Waits until this many message boxes have been answered.</summary>
     Public Sub EsperarMensajes(ByVal cuantos As Integer)
-        Dim limite As Date = Date.Now.AddSeconds(120)
-        While Mensajes.Count < cuantos
-            If Date.Now > limite Then
-                Throw New TimeoutException("Messages so far: " & String.Join(" | ", Mensajes))
-            End If
-            Thread.Sleep(50)
-        End While
+        Sondear(Function() Mensajes.Count >= cuantos, 120)
     End Sub
 
     ''' <summary>Waits until a window has been closed and disposed.</summary>
     Public Sub EsperarDesecho(ByVal ventanaCerrada As Form)
-        Dim limite As Date = Date.Now.AddSeconds(60)
-        While Not ventanaCerrada.IsDisposed
+        Sondear(Function() ventanaCerrada.IsDisposed, 60)
+    End Sub
+
+    Private Sub Sondear(ByVal condicion As Func(Of Boolean), ByVal segundos As Integer)
+        Dim limite As Date = Date.Now.AddSeconds(segundos)
+        While Not condicion()
             If Date.Now > limite Then
-                Throw New TimeoutException("The window was not closed.")
+                Throw New TimeoutException("Still waiting. Messages so far: " & String.Join(" | ", Mensajes))
             End If
             Thread.Sleep(50)
         End While
