@@ -1,10 +1,11 @@
 ''' <summary>
-''' The selection window: the terms and careers it lists, and what Continuar refuses.
+''' The selection window: the terms and careers it lists, what Continuar refuses, and its designed
+''' size (637 by 286, every option and both buttons in view) whichever mode is picked.
 ''' </summary>
 Public Class SeleccionTests
 
     <Fact>
-    Public Sub Lista_periodos_y_carreras_y_rechaza_cada_seleccion_incompleta()
+    Public Sub Lista_periodos_y_carreras_guarda_su_tamano_y_rechaza_cada_seleccion_incompleta()
         Bd.Limpiar()
         Bd.Ejecutar("INSERT INTO Carreras (clave_carrera, Nombrecarrera, grado) VALUES (@p0, @p1, 'L'), (@p2, @p3, 'L')",
                     "ING", "Ingeniería", "MED", "Medicina")
@@ -12,8 +13,11 @@ Public Class SeleccionTests
 
         Using p As New Pantalla(Function() New FSeleccionaIndividual_Todos(Bd.Conexion, "prueba", "1", False))
             Dim f As FSeleccionaIndividual_Todos = CType(p.Ventana, FSeleccionaIndividual_Todos)
+            Dim tamanoDisenado As Action = Sub() Assert.Equal(New Size(637, 286), p.Leer(Function() f.Size))
+            tamanoDisenado()
 
             p.Hacer(Sub() f.rb_individual.Checked = True)
+            tamanoDisenado()
             p.Pulsar(f.b_continuar)
             p.EsperarMensajes(2)
             Assert.Equal({"Es necesario escribir la clave única", "Clave única no válida..."}, p.Mensajes)
@@ -31,17 +35,21 @@ Public Class SeleccionTests
                 {$"{inicio}-{inicio + 1}  S1", $"{inicio - 1}-{inicio}  VE", $"{inicio - 1}-{inicio}  S2", $"{inicio - 1}-{inicio}  IV"},
                 {$"{inicio}-{inicio + 1}  S2", $"{inicio}-{inicio + 1}  IV", $"{inicio}-{inicio + 1}  S1", $"{inicio - 1}-{inicio}  VE"})
             p.Hacer(Sub() f.rb_XSemestre.Checked = True)
+            tamanoDisenado()
             Assert.Equal(esperados, p.Leer(Function() f.cbOpciones.Items.Cast(Of String)().ToArray()))
             p.Pulsar(f.b_continuar)
             p.EsperarMensajes(p.Mensajes.Count + 1)
             Assert.Equal("Es necesario seleccionar un ciclo escolar", p.Mensajes.Last())
 
             p.Hacer(Sub() f.rb_XCarrera.Checked = True)
+            tamanoDisenado()
             Assert.Equal({"MED - Medicina", "ING - Ingeniería"}, p.Leer(Function() f.cbOpciones.Items.Cast(Of String)().ToArray()))
             p.Pulsar(f.b_continuar)
             p.EsperarMensajes(p.Mensajes.Count + 1)
             Assert.Equal("Es necesario seleccionar una carrera", p.Mensajes.Last())
 
+            p.Hacer(Sub() f.rb_todos.Checked = True)
+            tamanoDisenado()
             p.Pulsar(f.b_cancelar)
             p.EsperarDesecho(f)
         End Using
