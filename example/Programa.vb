@@ -26,8 +26,9 @@ Module Programa
             ventana = New FSeleccionaIndividual_Todos(conexion, usuario, entidad, pruebaDUI)
         End If
         ' The import's Salir calls Application.ExitThread inside its modal window; under Mono that
-        ' disposes the windows but leaves this loop running, so the program ends with its window.
-        AddHandler ventana.Disposed, Sub() Environment.Exit(0)
+        ' disposes the windows but leaves the message loop running, and ending the program from
+        ' inside that click hangs Mono's shutdown. The loop itself ends it once the window is gone.
+        AddHandler Application.Idle, Sub() If ventana.IsDisposed Then Environment.Exit(0)
         Application.Run(ventana)
     End Sub
 
