@@ -202,16 +202,22 @@ Public Class FImportar_Grupos_DUI
                         Return False
                     End If
                     DT_GRUPOS_DUI = MComun.Consulta_GRUPOS_DUI_BD(tmp_error)    'obtenemos los Grupos del proceso de DUI
+                    ' The query has shown its error; the run ends as failed, with nothing deleted.
+                    If DT_GRUPOS_DUI Is Nothing Then
+                        ProgressBar4.Style = ProgressBarStyle.Blocks
+                        Call Mostrar_Ocultar_Texto_Estado(6)
+                        Return False
+                    End If
                     Dim grupos_validar As Grupos = Nothing, estuvo_en_tabla_horario_2 As Boolean = False
+                    ' Built afresh on each run, so an earlier run's groups are not inserted again.
+                    lgrupos = Nothing
                     If cancelo Then
                         Return False
                     End If
 
                     If Not DT_GRUPOS_DUI Is Nothing Then
                         If DT_GRUPOS_DUI.Rows.Count > 0 Then
-                            ' The counter is Int16, so CShort overflows past 32767. The staging
-                            ' table must hold at most 32767 rows.
-                            Dim contador As Int16 = 0
+                            Dim contador As Integer = 0
                             While contador <= DT_GRUPOS_DUI.Rows.Count - 1
                                 If cancelo Then
                                     Return False
@@ -236,7 +242,7 @@ Public Class FImportar_Grupos_DUI
 
                                     Return False
                                 End If
-                                contador = CShort(contador + 1)
+                                contador = contador + 1
                             End While
 
                         End If
@@ -287,6 +293,9 @@ Public Class FImportar_Grupos_DUI
 
                                 Application.DoEvents()
                                 If cancelo = True Then
+                                    ' As after a failed insert, the groups already inserted are
+                                    ' deleted again, so no partial set remains.
+                                    Call MComun.Eliminar_Ingles_ProfesoresMateriasHorario_BD(clave_ciclo_escolar, periodo)
                                     Return False
                                 End If
                                 ' Groups are inserted one at a time, and the first result other
@@ -307,6 +316,7 @@ Public Class FImportar_Grupos_DUI
                                 End If
                                 Application.DoEvents()
                                 If cancelo Then
+                                    Call MComun.Eliminar_Ingles_ProfesoresMateriasHorario_BD(clave_ciclo_escolar, periodo)
                                     Return False
                                 End If
                             Next
@@ -690,7 +700,7 @@ Public Class FImportar_Grupos_DUI
             CType(row.Item("cve_gpo"), String), CStr(CLng(row.Item("cve_maes"))), CType(row.Item("capacidad"), Int16), _
             CStr(CLng(row.Item("cve_mat"))), CType(dia, String)))
         Else
-            Dim contador As Int16 = 0
+            Dim contador As Integer = 0
             While contador <= lgrupos.Count - 1
                 ' An entry matches only when subject, group, RPE, room, start time and end time
                 ' all agree. Then only the day digit is appended, so Dia lists days in the order
@@ -707,7 +717,7 @@ Public Class FImportar_Grupos_DUI
                     lgrupos.Insert(contador, tmp_grupos)
                     Return lgrupos
                 End If
-                contador = CShort(contador + 1)
+                contador = contador + 1
             End While
 
             ' preguntar si no recorrió todo el for, es decir, si ya encontró una igualdad para no almacenarla
@@ -752,7 +762,7 @@ Public Class FImportar_Grupos_DUI
         Dim no_procesa As Int16 = 0
 
         Dim tmp_grupos As Grupos
-        Dim contador As Int16 = 0
+        Dim contador As Integer = 0
         While contador <= lgrupos.Count - 1
             no_procesa = 0
             tmp_grupos = CType(lgrupos.Item(contador), Grupos)
@@ -771,7 +781,7 @@ Public Class FImportar_Grupos_DUI
 
                 lgrupos.Insert(contador, tmp_grupos)
             End If
-            contador = CShort(contador + 1)
+            contador = contador + 1
         End While
 
         Return lgrupos
@@ -841,6 +851,9 @@ Public Class FImportar_Grupos_DUI
             Dim Registros_SQL As Long = 0
             '----------------
             Dim lcampos_faltantes As ArrayList = Compara_Campos_SQL_vs_DBF("GRUPOS_DUI", DT_RAM_GDUI)
+            If lcampos_faltantes Is Nothing Then
+                Return False
+            End If
             ' Field problems block the import before anything is copied. Flag 1 marks a DBF field
             ' missing from the SQL table; flag 2 marks a type mismatch.
             If lcampos_faltantes.Count > 0 Then
@@ -1058,9 +1071,10 @@ Public Class FImportar_Grupos_DUI
             End While
 
         Else
-            ' If either side is empty, this message is shown and an empty list is returned, which
-            ' Iniciar_Copia_DBF_SQL treats as no missing fields.
+            ' If either side is empty, this message is shown and Nothing is returned, which stops
+            ' Iniciar_Copia_DBF_SQL before anything is copied.
             MessageBox.Show("No fué posible verificar las columnas requisito", "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return Nothing
         End If
 
         Return lcampos_faltantes

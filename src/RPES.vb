@@ -4,8 +4,7 @@ Public Class RPES
 
     End Sub
     Public Sub Carga_RPES(ByVal dt As DataTable, ByVal campo As String)
-        ' Int16 counter: more than 32767 rows overflows.
-        Dim dr As Int16
+        Dim dr As Integer
         For dr = 0 To dt.Rows.Count - 1
             ' The break before each number leaves the first line empty.
             Me.TextBox1.Text = Me.TextBox1.Text & vbCrLf & CLng(dt.Rows(dr).Item(campo))

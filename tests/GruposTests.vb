@@ -49,12 +49,17 @@ Public Class GruposTests
                           "¿ Los Profesores Firman ? "}, p.Mensajes)
             Assert.Equal({"Hecho", "Hecho", "Hecho", "Hecho", "4", "4"},
                          p.Leer(Function() {f.lab_p1.Text, f.lab_p2.Text, f.lab_p3.Text, f.lab_p4.Text, f.lab_son.Text, f.lab_van.Text}))
+            ' The D4 group meets for exactly four hours, so it keeps its day; its second hours have no room.
+            Assert.Equal({"1234 5001 01 A1 12 7.00-9.00 1", "1234 5001 01 B2 3 10.00-12.00 1", "1234 5002 02 C3 6 8.00-13.00 1",
+                          "1234 5003 03 D4 1 8.00-12.00 1", "1234 7001 09 Z9 1 7.00-9.00 "}, Horario("2024-2025", "S1"))
+
+            ' A second file in the same window: only its groups are in the schedule.
+            p.Archivo = Dbf.Grupos("grupos", ("04", "24-25", "S1", "E5", "07:0009:00", 5004, "1234"))
+            Iniciar(p)
+            Assert.Equal({"1234 5004 04 E5 1 7.00-9.00 1", "1234 7001 09 Z9 1 7.00-9.00 "}, Horario("2024-2025", "S1"))
         End Using
-        ' The D4 group meets for exactly four hours, so it keeps its day; its second hours have no room.
-        Assert.Equal({"1234 5001 01 A1 12 7.00-9.00 1", "1234 5001 01 B2 3 10.00-12.00 1", "1234 5002 02 C3 6 8.00-13.00 1",
-                      "1234 5003 03 D4 1 8.00-12.00 1", "1234 7001 09 Z9 1 7.00-9.00 "}, Horario("2024-2025", "S1"))
         Assert.Single(Horario("2023-2024", "S2"))
-        Assert.Equal({"A1", "B2", "C3", "D4"}, Bd.Consultar("SELECT clave_salon FROM Salones ORDER BY 1").AsEnumerable().Select(Function(r) r(0).ToString()))
+        Assert.Equal({"A1", "B2", "C3", "D4", "E5"}, Bd.Consultar("SELECT clave_salon FROM Salones ORDER BY 1").AsEnumerable().Select(Function(r) r(0).ToString()))
     End Sub
 
     <Fact>
@@ -107,23 +112,32 @@ Public Class GruposTests
             Iniciar(p)
             Assert.Equal({"NO Seleccionó el Archivo, es necesario que lo Seleccione"}, p.Mensajes)
 
-            ' Cancelar, clicked as soon as it shows while the import runs.
+            ' Cancelar, clicked as soon as it shows from the moment given while the import runs.
+            Dim cancelarDesde As Action(Of Func(Of Boolean)) =
+                Sub(momento) p.Hacer(Sub()
+                                         Dim persona As New Timer With {.Interval = 1}
+                                         AddHandler persona.Tick, Sub()
+                                                                      If momento() AndAlso f.b_cancelar.Visible AndAlso f.b_cancelar.CanSelect Then
+                                                                          persona.Stop()
+                                                                          f.b_cancelar.PerformClick()
+                                                                      End If
+                                                                  End Sub
+                                         persona.Start()
+                                     End Sub)
             p.Mensajes.Clear()
             p.Archivo = Dbf.Grupos("grupos", ("01", "24-25", "S1", "A1", "07:0009:00", 5001, "1234"))
-            p.Hacer(Sub()
-                        Dim persona As New Timer With {.Interval = 1}
-                        AddHandler persona.Tick, Sub()
-                                                     If f.b_cancelar.Visible AndAlso f.b_cancelar.CanSelect Then
-                                                         persona.Stop()
-                                                         f.b_cancelar.PerformClick()
-                                                     End If
-                                                 End Sub
-                        persona.Start()
-                    End Sub)
+            cancelarDesde(Function() True)
             Iniciar(p)
             Assert.Equal({"¿Está seguro que desea CANCELAR el proceso?"}, p.Mensajes)
+            Assert.Equal(antes, Horario("2024-2025", "S1"))
+
+            ' Cancelar while the groups are inserted, from the second on: none of them stays.
+            p.Archivo = Dbf.Grupos("grupos", ("01", "24-25", "S1", "A1", "07:0009:00", 5001, "1234"),
+                                   ("02", "24-25", "S1", "B2", "07:0009:00", 5002, "1234"), ("03", "24-25", "S1", "C3", "07:0009:00", 5003, "1234"))
+            cancelarDesde(Function() Val(f.lab_van.Text) >= 2)
+            Iniciar(p)
+            Assert.Equal({"1234 7001 09 Z9 1 7.00-9.00 "}, Horario("2024-2025", "S1"))
         End Using
-        Assert.Equal(antes, Horario("2024-2025", "S1"))
     End Sub
 
     <Fact>
