@@ -325,9 +325,12 @@ Public Class FSeleccionaIndividual_Todos
 
             sz = New Size(470, 21)
 
-            For Each dr As DataRow In carreras.Rows
-                cbOpciones.Items.Insert(0, dr.Item("clave_carrera").ToString() + " - " + dr.Item("Nombrecarrera").ToString)
-            Next
+            ' carreras is Nothing when the list could not be read or is empty: nothing is listed.
+            If Not carreras Is Nothing Then
+                For Each dr As DataRow In carreras.Rows
+                    cbOpciones.Items.Insert(0, dr.Item("clave_carrera").ToString() + " - " + dr.Item("Nombrecarrera").ToString)
+                Next
+            End If
         End If
 
         cbOpciones.Size = sz

@@ -7,6 +7,13 @@ Public Class SeleccionTests
     <Fact>
     Public Sub Lista_periodos_y_carreras_guarda_su_tamano_y_rechaza_cada_seleccion_incompleta()
         Bd.Limpiar()
+        ' With no careers in the database, Por Carrera lists none.
+        Using p As New Pantalla(Function() New FSeleccionaIndividual_Todos(Bd.Conexion, "prueba", "1", False))
+            Dim f As FSeleccionaIndividual_Todos = CType(p.Ventana, FSeleccionaIndividual_Todos)
+            p.Hacer(Sub() f.rb_XCarrera.Checked = True)
+            Assert.Equal(0, p.Leer(Function() f.cbOpciones.Items.Count))
+        End Using
+
         Bd.Ejecutar("INSERT INTO Carreras (clave_carrera, Nombrecarrera, grado) VALUES (@p0, @p1, 'L'), (@p2, @p3, 'L')",
                     "ING", "Ingeniería", "MED", "Medicina")
         Bd.Ejecutar("INSERT INTO Alumnos (clave_unica, nombre, apellido_paterno, apellido_materno) VALUES (@p0, 'Ana', 'Ruiz', 'Paz')", 123456)
