@@ -422,10 +422,9 @@ Public Class Importar_DUI_Service
         'Se aprovecha para crear los registros necesarios de CarreraPlan a insertar en BD del RPES
         Dim DT_cambios_carrera As DataTable = RetornaCicloCambioCarreraPlan(alumno.ClaveUnica)
         Dim filasCarreraPlan() As DataRow = DT_cambios_carrera.Select("", "ciclo ASC")
-        ' Entries are added in the table's row order. PrepararRegistrosDUI takes entry i+1 as the
-        ' change that follows entry i, and the last entry as the current one, so the rows must
-        ' come back in chronological order.
-        For Each row As DataRow In DT_cambios_carrera.Rows
+        ' Entries are added by cycle, oldest first. PrepararRegistrosDUI takes entry i+1 as the
+        ' change that follows entry i, and the last entry as the current one.
+        For Each row As DataRow In filasCarreraPlan
             ' CShort on a null generacion or activo throws. The exception reaches ProcesarKardex's
             ' catch and the student is logged as failed.
             Dim carrPlan As New CarreraPlan(row("clave_carrera"), row("clave_plan_estudios"), CShort(row("generacion")), row("grado"), _
@@ -485,7 +484,7 @@ Public Class Importar_DUI_Service
                 ' A single error in any pass rejects the whole student: nothing is counted and no
                 ' exam types are recalculated.
                 If String.IsNullOrEmpty(error_) = False Then
-                    InsertarDatoDAtagridView(DataGridView1, claveUnica, error_)
+                    InsertarDatoDAtagridView(DataGridView1, alumno.ClaveUnica, error_)
                     avance_ = False
                 End If
             Next
@@ -523,7 +522,7 @@ Public Class Importar_DUI_Service
             Dim error_ As String = String.Empty
             ActualizarTipoExamenKardexDUI(alumno, materiaDUI, error_)
             If String.IsNullOrEmpty(error_) = False Then
-                InsertarDatoDAtagridView(DataGridView1, claveUnica, error_)
+                InsertarDatoDAtagridView(DataGridView1, alumno.ClaveUnica, error_)
                 avance_ = False
             End If
         Next
@@ -596,11 +595,11 @@ Public Class Importar_DUI_Service
     ''' <param name="suma">Valor a sumar</param>
     ''' <remarks></remarks>
     Private Sub ActualizarLabel(ByVal etiqueta As Label, ByVal suma As Int16)
-        ' Counters are Int16 values parsed from the label text. A total past 32767 throws
-        ' OverflowException ("32767" plus 1), and non-numeric text throws InvalidCastException.
-        Dim valorActual As Int16
+        ' Counters are Integer values parsed from the label text; non-numeric text throws
+        ' InvalidCastException.
+        Dim valorActual As Integer
         If Not String.IsNullOrEmpty(etiqueta.Text) Then
-            valorActual = CShort(etiqueta.Text)
+            valorActual = CInt(etiqueta.Text)
         Else
             valorActual = 0
         End If
@@ -748,7 +747,7 @@ Public Class Importar_DUI_Service
             End If
 
         Catch ex As Exception
-            DataGridView1 = InsertarDatoDAtagridView(DataGridView1, Me.claveUnica, "Error en el proceso...")
+            DataGridView1 = InsertarDatoDAtagridView(DataGridView1, claveUnica, "Error en el proceso...")
         End Try
     End Sub
 
@@ -1556,9 +1555,9 @@ Public Class Importar_DUI_Service
                     resultado = Inicia_Importacion(claveUnica, ciclo, tipo, periodo, tipo)
                     If resultado = False Then
                         ValidarProgressBar()
-                        ' e.Cancel is not set here, so RunWorkerCompleted still applies state 4
-                        ' afterwards.
                         Mostrar_Ocultar_Controles(3)
+                        ' So that RunWorkerCompleted keeps the cancelled state.
+                        e.Cancel = True
                     End If
 
                 End If
@@ -1712,8 +1711,10 @@ Public Class Importar_DUI_Service
                     Next cve_unica
                     DT.AcceptChanges()
                     ' The box is owned by a new TopMost form so it shows above this TopMost
-                    ' window.
-                    MessageBox.Show(New Form() With {.TopMost = True}, "Se ha detectado que algunos alumnos no tienen toda la información necesaria para completar la importación de sus datos. Por esta razón, serán excluidos del proceso. Por favor, verifique esta información con el departamento del DUI.", "INFORMACIÓN DE ALUMNOS INCOMPLETA", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                    ' window; that form is disposed once the box is closed.
+                    Using propietario As New Form() With {.TopMost = True}
+                        MessageBox.Show(propietario, "Se ha detectado que algunos alumnos no tienen toda la información necesaria para completar la importación de sus datos. Por esta razón, serán excluidos del proceso. Por favor, verifique esta información con el departamento del DUI.", "INFORMACIÓN DE ALUMNOS INCOMPLETA", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                    End Using
                 End If
             End If
         End If

@@ -63,15 +63,19 @@ Friend Module Escenario
 
     ''' <summary>
     ''' Opens the selection window, chooses a mode with its option, presses Continuar, then
-    ''' Procesar, and waits until the import window reports it finished. The window stays open.
+    ''' Procesar, and waits until the import's worker has ended with the window reporting the
+    ''' state given (finished unless told). The window stays open.
     ''' </summary>
-    Public Function Importar(ByVal p As Pantalla, ByVal elegir As Action(Of FSeleccionaIndividual_Todos)) As Importar_DUI_Service
+    Public Function Importar(ByVal p As Pantalla, ByVal elegir As Action(Of FSeleccionaIndividual_Todos),
+                             Optional ByVal estado As String = "Proceso Terminado...") As Importar_DUI_Service
         Dim seleccion As FSeleccionaIndividual_Todos = CType(p.Ventana, FSeleccionaIndividual_Todos)
         p.Hacer(Sub() elegir(seleccion))
         p.Pulsar(seleccion.b_continuar)
         Dim importacion As Importar_DUI_Service = p.Esperar(Of Importar_DUI_Service)()
+        Dim trabajador As ComponentModel.BackgroundWorker = CType(GetType(Importar_DUI_Service).GetField("hiloEspera",
+            Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(importacion), ComponentModel.BackgroundWorker)
         p.Pulsar(importacion.b_iniciar_procesod)
-        p.Esperar(Function() importacion.s.Text = "Proceso Terminado...")
+        p.Esperar(Function() importacion.s.Text = estado AndAlso Not trabajador.IsBusy)
         Return importacion
     End Function
 

@@ -124,7 +124,8 @@ Public Class KardexTests
         Escenario.Dui(123456, 5002, "2019-2020", "S1", "7", "A")
 
         Using p As Pantalla = Escenario.Seleccion()
-            Dim importacion As Importar_DUI_Service = Escenario.Importar(p, Sub(f) PorAlumno(f, "123456"))
+            ' The import that stopped ends as cancelled, not as finished.
+            Dim importacion As Importar_DUI_Service = Escenario.Importar(p, Sub(f) PorAlumno(f, "123456"), "Proceso cancelado...")
             Assert.Contains("Es necesario registrar los siguientes ciclos escolares: " & vbCrLf & vbCrLf & "2019-2020", p.Mensajes.Single())
             p.Mensajes.Clear()
             Salir(p, importacion)
