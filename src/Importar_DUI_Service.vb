@@ -1631,8 +1631,8 @@ Public Class Importar_DUI_Service
         ' First, handle the case where an exception was thrown.
         If e.Cancelled Then
 
-            ' e.Cancelled reflects the e.Cancel set in bw_DoWork, which covers the batch cancel
-            ' and the errors handled there.
+            ' e.Cancelled reflects the e.Cancel set in bw_DoWork, which covers the batch cancel,
+            ' a failed individual import and the errors handled there.
             Mostrar_Ocultar_Controles(3)
             'the worker was canceled
         Else
