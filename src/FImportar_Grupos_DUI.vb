@@ -202,12 +202,6 @@ Public Class FImportar_Grupos_DUI
                         Return False
                     End If
                     DT_GRUPOS_DUI = MComun.Consulta_GRUPOS_DUI_BD(tmp_error)    'obtenemos los Grupos del proceso de DUI
-                    ' The query has shown its error; the run ends as failed, with nothing deleted.
-                    If DT_GRUPOS_DUI Is Nothing Then
-                        ProgressBar4.Style = ProgressBarStyle.Blocks
-                        Call Mostrar_Ocultar_Texto_Estado(6)
-                        Return False
-                    End If
                     Dim grupos_validar As Grupos = Nothing, estuvo_en_tabla_horario_2 As Boolean = False
                     ' Built afresh on each run, so an earlier run's groups are not inserted again.
                     lgrupos = Nothing
@@ -246,6 +240,11 @@ Public Class FImportar_Grupos_DUI
                             End While
 
                         End If
+                    Else
+                        ' The query has shown its error; the run ends as failed, with nothing deleted.
+                        ProgressBar4.Style = ProgressBarStyle.Blocks
+                        Call Mostrar_Ocultar_Texto_Estado(6)
+                        Return False
                     End If
                     '-----------------Validar Grupos que se impartan Sábado-----------------------
                     If Not lgrupos Is Nothing Then

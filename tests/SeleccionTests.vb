@@ -8,7 +8,7 @@ Public Class SeleccionTests
     Public Sub Lista_periodos_y_carreras_guarda_su_tamano_y_rechaza_cada_seleccion_incompleta()
         Bd.Limpiar()
         ' With no careers in the database, Por Carrera lists none.
-        Using p As New Pantalla(Function() New FSeleccionaIndividual_Todos(Bd.Conexion, "prueba", "1", False))
+        Using p As Pantalla = Escenario.Seleccion()
             Dim f As FSeleccionaIndividual_Todos = CType(p.Ventana, FSeleccionaIndividual_Todos)
             p.Hacer(Sub() f.rb_XCarrera.Checked = True)
             Assert.Equal(0, p.Leer(Function() f.cbOpciones.Items.Count))
@@ -18,7 +18,7 @@ Public Class SeleccionTests
                     "ING", "Ingeniería", "MED", "Medicina")
         Bd.Ejecutar("INSERT INTO Alumnos (clave_unica, nombre, apellido_paterno, apellido_materno) VALUES (@p0, 'Ana', 'Ruiz', 'Paz')", 123456)
 
-        Using p As New Pantalla(Function() New FSeleccionaIndividual_Todos(Bd.Conexion, "prueba", "1", False))
+        Using p As Pantalla = Escenario.Seleccion()
             Dim f As FSeleccionaIndividual_Todos = CType(p.Ventana, FSeleccionaIndividual_Todos)
             Dim tamanoDisenado As Action = Sub() Assert.Equal(New Size(637, 286), p.Leer(Function() f.Size))
             tamanoDisenado()
