@@ -58,7 +58,7 @@ Partial Class Importar_DUI_Service
         Me.colVer = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.colError = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.GroupBox3 = New System.Windows.Forms.GroupBox()
-        Me.s = New System.Windows.Forms.Label()
+        Me.lbEstado = New System.Windows.Forms.Label()
         Me.Timer1 = New System.Windows.Forms.Timer(Me.components)
         Me.lbHoraInicial = New System.Windows.Forms.Label()
         Me.lbHInicial = New System.Windows.Forms.Label()
@@ -454,16 +454,16 @@ Partial Class Importar_DUI_Service
         Me.GroupBox3.TabStop = False
         Me.GroupBox3.Text = "Reporte..."
         '
-        's
+        'lbEstado
         '
-        Me.s.AutoSize = True
-        Me.s.Font = New System.Drawing.Font("Arial", 9.0!, CType((System.Drawing.FontStyle.Bold Or System.Drawing.FontStyle.Italic), System.Drawing.FontStyle), System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.s.Location = New System.Drawing.Point(342, 419)
-        Me.s.Name = "s"
-        Me.s.Size = New System.Drawing.Size(125, 15)
-        Me.s.TabIndex = 4
-        Me.s.Text = "Proceso terminado..."
-        Me.s.Visible = False
+        Me.lbEstado.AutoSize = True
+        Me.lbEstado.Font = New System.Drawing.Font("Arial", 9.0!, CType((System.Drawing.FontStyle.Bold Or System.Drawing.FontStyle.Italic), System.Drawing.FontStyle), System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lbEstado.Location = New System.Drawing.Point(342, 419)
+        Me.lbEstado.Name = "lbEstado"
+        Me.lbEstado.Size = New System.Drawing.Size(125, 15)
+        Me.lbEstado.TabIndex = 4
+        Me.lbEstado.Text = "Proceso terminado..."
+        Me.lbEstado.Visible = False
         '
         'Timer1
         '
@@ -526,7 +526,7 @@ Partial Class Importar_DUI_Service
         Me.BackColor = System.Drawing.Color.White
         Me.ClientSize = New System.Drawing.Size(504, 486)
         Me.Controls.Add(Me.gbTiempo)
-        Me.Controls.Add(Me.s)
+        Me.Controls.Add(Me.lbEstado)
         Me.Controls.Add(Me.GroupBox3)
         Me.Controls.Add(Me.lab_titulo)
         Me.Controls.Add(Me.TableLayoutPanel1)
@@ -582,7 +582,7 @@ Partial Class Importar_DUI_Service
     Friend WithEvents progress1 As System.Windows.Forms.Label
     Friend WithEvents progress2 As System.Windows.Forms.Label
     Friend WithEvents TableLayoutPanel2 As System.Windows.Forms.TableLayoutPanel
-    Friend WithEvents s As System.Windows.Forms.Label
+    Friend WithEvents lbEstado As System.Windows.Forms.Label
     Friend WithEvents lbTotalNum As System.Windows.Forms.Label
     Friend WithEvents Timer1 As System.Windows.Forms.Timer
     Friend WithEvents lbHoraInicial As System.Windows.Forms.Label

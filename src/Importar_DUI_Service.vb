@@ -1388,16 +1388,16 @@ Public Class Importar_DUI_Service
                 TableLayoutPanel1.Visible = True
             End If
 
-            If s.InvokeRequired Then
-                s.Invoke(New VoidAction(Sub()
-                                            s.Visible = True
-                                            s.Text = "Proceso cancelado..."
-                                            s.ForeColor = Color.Red
-                                        End Sub))
+            If lbEstado.InvokeRequired Then
+                lbEstado.Invoke(New VoidAction(Sub()
+                                                   lbEstado.Visible = True
+                                                   lbEstado.Text = "Proceso cancelado..."
+                                                   lbEstado.ForeColor = Color.Red
+                                               End Sub))
             Else
-                s.Visible = True
-                s.Text = "Proceso cancelado..."
-                s.ForeColor = Color.Red
+                lbEstado.Visible = True
+                lbEstado.Text = "Proceso cancelado..."
+                lbEstado.ForeColor = Color.Red
             End If
 
             ' Only the validated and total counters are zeroed; lab_actualizadosd keeps its value.
@@ -1472,16 +1472,16 @@ Public Class Importar_DUI_Service
                 TableLayoutPanel1.Visible = True
             End If
 
-            If s.InvokeRequired Then
-                s.Invoke(New VoidAction(Sub()
-                                            s.Visible = True
-                                            s.Text = "Proceso Terminado..."
-                                            s.ForeColor = Color.Blue
-                                        End Sub))
+            If lbEstado.InvokeRequired Then
+                lbEstado.Invoke(New VoidAction(Sub()
+                                                   lbEstado.Visible = True
+                                                   lbEstado.Text = "Proceso Terminado..."
+                                                   lbEstado.ForeColor = Color.Blue
+                                               End Sub))
             Else
-                s.Visible = True
-                s.Text = "Proceso Terminado..."
-                s.ForeColor = Color.Blue
+                lbEstado.Visible = True
+                lbEstado.Text = "Proceso Terminado..."
+                lbEstado.ForeColor = Color.Blue
             End If
 
             ' Closes an owned form named "RPES" if there is one.

@@ -75,7 +75,7 @@ Friend Module Escenario
         Dim trabajador As ComponentModel.BackgroundWorker = CType(GetType(Importar_DUI_Service).GetField("hiloEspera",
             Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(importacion), ComponentModel.BackgroundWorker)
         p.Pulsar(importacion.b_iniciar_procesod)
-        p.Esperar(Function() importacion.s.Text = estado AndAlso Not trabajador.IsBusy)
+        p.Esperar(Function() importacion.lbEstado.Text = estado AndAlso Not trabajador.IsBusy)
         Return importacion
     End Function
 

@@ -171,7 +171,7 @@ Public Class KardexTests
             p.Pulsar(f.b_continuar)
             Dim importacion As Importar_DUI_Service = p.Esperar(Of Importar_DUI_Service)()
             p.Pulsar(importacion.b_cancelard)
-            p.Esperar(Function() importacion.s.Text = "Proceso cancelado..." AndAlso importacion.b_cancelard.Text = "Salir")
+            p.Esperar(Function() importacion.lbEstado.Text = "Proceso cancelado..." AndAlso importacion.b_cancelard.Text = "Salir")
             Assert.False(p.Leer(Function() importacion.b_iniciar_procesod.Visible))
             Salir(p, importacion)
         End Using
