@@ -398,14 +398,14 @@ Public Class FSeleccionaIndividual_Todos
         Dim cActual As New CicloEscolar
         Dim cAnterior As New CicloEscolar
 
-        Dim dv As String = ""
-        Dim i As String = ""
+        Dim verano As String = ""
+        Dim invierno As String = ""
 
         Dim rs As DataTable = New DataTable()
         rs.Columns.Add("Semestre", GetType(System.String))
 
         If ObtenerCicloEscolarActual(cActual, cAnterior) Then
-            BuscaVeranosInviernos(dv, i, cActual, cAnterior)
+            BuscaVeranosInviernos(verano, invierno, cActual, cAnterior)
 
 
             ' The list shows newest first. When the current term is S1 it reads: current, summer
@@ -413,14 +413,14 @@ Public Class FSeleccionaIndividual_Todos
             ' reads: current, winter of the current ciclo, previous term, summer of the year
             ' before.
             If cActual.Periodo = "S1" Then
-                rs.Rows.Add(New Object() {i})
+                rs.Rows.Add(New Object() {invierno})
                 rs.Rows.Add(New Object() {cAnterior.Ciclo + "  " + cAnterior.Periodo})
-                rs.Rows.Add(New Object() {dv})
+                rs.Rows.Add(New Object() {verano})
                 rs.Rows.Add(New Object() {cActual.Ciclo + "  " + cActual.Periodo})
             Else
-                rs.Rows.Add(New Object() {dv})
+                rs.Rows.Add(New Object() {verano})
                 rs.Rows.Add(New Object() {cAnterior.Ciclo + "  " + cAnterior.Periodo})
-                rs.Rows.Add(New Object() {i})
+                rs.Rows.Add(New Object() {invierno})
                 rs.Rows.Add(New Object() {cActual.Ciclo + "  " + cActual.Periodo})
             End If
 
