@@ -192,7 +192,7 @@ Public Class FImportar_Grupos_DUI
                 ' box is not hidden behind it, and raised again if the user declines.
                 Me.TopMost = False
                 '------------------------------------------------------------------
-                Dim tmp_error As String = ""
+                Dim clave_carrera_materia As String = ""
                 If MessageBox.Show("A continuación serán eliminados los GRUPOS de INGLÉS " & vbCrLf & vbCrLf & "del ciclo: " & _
                 clave_ciclo_escolar & " periodo: " & periodo & vbCrLf & vbCrLf & "¿ Desea Continuar ?", "PREGUNTA", _
                 MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
@@ -201,7 +201,7 @@ Public Class FImportar_Grupos_DUI
                     If cancelo Then
                         Return False
                     End If
-                    DT_GRUPOS_DUI = MComun.Consulta_GRUPOS_DUI_BD(tmp_error)    'obtenemos los Grupos del proceso de DUI
+                    DT_GRUPOS_DUI = MComun.Consulta_GRUPOS_DUI_BD(clave_carrera_materia)    'obtenemos los Grupos del proceso de DUI
                     Dim grupos_validar As Grupos = Nothing, estuvo_en_tabla_horario_2 As Boolean = False
                     ' Built afresh on each run, so an earlier run's groups are not inserted again.
                     lgrupos = Nothing
@@ -299,7 +299,7 @@ Public Class FImportar_Grupos_DUI
                                 End If
                                 ' Groups are inserted one at a time, and the first result other
                                 ' than BIEN ends the loop.
-                                If Not MComun.Insertar_GruposMateriasHorario_BD(CType(lgrupos.Item(contador2), Grupos), clave_ciclo_escolar, periodo, estuvo_en_tabla_horario_2, tmp_error, firma_profesor) = Enumeradores.INSERCION.BIEN Then
+                                If Not MComun.Insertar_GruposMateriasHorario_BD(CType(lgrupos.Item(contador2), Grupos), clave_ciclo_escolar, periodo, estuvo_en_tabla_horario_2, clave_carrera_materia, firma_profesor) = Enumeradores.INSERCION.BIEN Then
                                     MessageBox.Show(estuvo_en_tabla_horario_2, "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                                     ' A failed insert deletes the period's English groups again,
